@@ -1,0 +1,37 @@
+Imports System.Configuration
+Imports Npgsql
+
+Namespace Cylaza.Mediware.CAS.Domain
+
+    ' The connection and parameter code that the domain classes share; values go in as @p0, @p1, ...
+    Friend Module DataAccess
+
+        Private Function NewCommand(ByVal sql As String, ByVal values() As Object) As NpgsqlCommand
+            Dim con As New NpgsqlConnection(ConfigurationManager.ConnectionStrings("PAssessment").ConnectionString)
+            Dim cmd As New NpgsqlCommand(sql, con)
+            For i As Integer = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue("p" & i, If(values(i), DBNull.Value))
+            Next
+            con.Open()
+            Return cmd
+        End Function
+
+        Public Function GetTable(ByVal sql As String, ByVal ParamArray values() As Object) As DataTable
+            Dim dt As New DataTable
+            Using cmd As NpgsqlCommand = NewCommand(sql, values), con As NpgsqlConnection = cmd.Connection
+                Using reader As NpgsqlDataReader = cmd.ExecuteReader()
+                    dt.Load(reader)
+                End Using
+            End Using
+            Return dt
+        End Function
+
+        Public Function Execute(ByVal sql As String, ByVal ParamArray values() As Object) As Integer
+            Using cmd As NpgsqlCommand = NewCommand(sql, values), con As NpgsqlConnection = cmd.Connection
+                Return cmd.ExecuteNonQuery()
+            End Using
+        End Function
+
+    End Module
+
+End Namespace
