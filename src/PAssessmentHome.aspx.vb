@@ -125,6 +125,7 @@ Partial Class PatientAssessment_PAssessmentHome
                 str.AppendLine("</article>")
                 str.AppendLine("</div>")
             End If
+            CType(Master.FindControl("divMenu"), HtmlControls.HtmlGenericControl).InnerHtml = str.ToString()
 
             Return True
 
