@@ -42,30 +42,23 @@ Partial Class PatientAssessment_PAssessmentHome
     <WebMethod()> _
     Public Shared Function ConfirmCancel(ByVal AssessNo As String, ByVal Remark As String) As String
 
-        Dim strCancelAssessmentStatus As String
         Try
 
             Dim _PAssessment As New PAssessmentBLL
             If IsNothing(HttpContext.Current.Session("UserCode")) Then
-                strCancelAssessmentStatus = "E" 'Session expired
-                Return strCancelAssessmentStatus
+                Return "E" 'Session expired
             End If
             Dim blnCancelStatus As Boolean = _PAssessment.CancelAssessment(AssessNo, Remark.Trim(), HttpContext.Current.Session("HoCode"))
             If blnCancelStatus = True Then
-                strCancelAssessmentStatus = "S"
-                Return strCancelAssessmentStatus
+                Return "S"
             Else
 
-                strCancelAssessmentStatus = "F"
-                Return strCancelAssessmentStatus
+                Return "F"
 
             End If
 
         Catch ex As Exception
-            strCancelAssessmentStatus = "F"
-            Return strCancelAssessmentStatus
-        Finally
-
+            Return "F"
         End Try
     End Function
 
