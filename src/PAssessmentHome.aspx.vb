@@ -16,12 +16,10 @@ Partial Class PatientAssessment_PAssessmentHome
 
             LoadMenu()
 
-            Dim mRemarkParam As String = ""
-            mRemarkParam = New PAssessmentBLL().GetRemarkPram(Session("HoCode"))
+            Dim mRemarkParam As String = New PAssessmentBLL().GetRemarkPram(Session("HoCode"))
             hidRemarkParam.Value = mRemarkParam
             If mRemarkParam = "Y" Then
-                Dim dtReason As New DataTable
-                dtReason = New PharmacyStoreBLL().GetCancelReasonMaster("P")
+                Dim dtReason As DataTable = New PharmacyStoreBLL().GetCancelReasonMaster("P")
                 With Me.cmbRemark
                     .DataSource = dtReason
                     .DataTextField = "RSC_DESC"
@@ -65,7 +63,7 @@ Partial Class PatientAssessment_PAssessmentHome
     Private Function LoadMenu() As Boolean
 
         Dim bl As New MenuBLL
-        Dim dt As New DataTable
+        Dim dt As DataTable
         Dim iGrp As Integer
         Dim str As New System.Text.StringBuilder
         Dim strMUrl As String = ""
