@@ -134,7 +134,7 @@ Partial Class PatientAssessment_PAssessmentHome
         If addScriptTag = True Then
             Script = "$(document).ready(function() {   " & Script & "});"
         End If
-        ScriptManager.RegisterClientScriptBlock(Me, Me.[GetType](), DateTime.Now.ToString("yyyyMMddHHmmss") + CStr(Rnd(1500)), Script, True)
+        ScriptManager.RegisterClientScriptBlock(Me, Me.GetType(), DateTime.Now.ToString("yyyyMMddHHmmss") + CStr(Rnd(1500)), Script, True)
 
 
     End Sub
